@@ -152,6 +152,9 @@ ErrorHandler:
             Me.Menu = Nothing
             Me.TopMost = True
             Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
+            ' Mono keeps the fixed dialog's size as the window's maximum size; this lifts it so the
+            ' window can be maximized.
+            Me.MaximumSize = Screen.FromControl(Me).Bounds.Size
         Else
             Me.TopMost = False
             Me.Menu = Me.MenuStrip1
@@ -307,7 +310,7 @@ ErrorHandler:
             ' that fits by height, Width = 1080 * 1.333 = 1440 and Left = (1920 - 1440) / 2 = 240.
             s = CType(videoDevice.DesiredFrameSize.Width / videoDevice.DesiredFrameSize.Height, Single)
             Me.WindowState = FormWindowState.Maximized
-            If VideoSourcePlayer.Height * s <= Me.ClientSize.Width Then
+            If Me.ClientSize.Height * s <= Me.ClientSize.Width Then
                 VideoSourcePlayer.Height = Me.ClientSize.Height + 2
                 VideoSourcePlayer.Width = CType(Me.ClientSize.Height * s, Integer)
                 VideoSourcePlayer.Top = -1

@@ -132,9 +132,10 @@ Public Class JobTests
         Assert.Equal(FormBorderStyle.None, f.FormBorderStyle)
         Assert.True(f.TopMost)
         Assert.Null(f.Menu)
+        WaitFor(Function() f.ClientSize = Screen.PrimaryScreen.Bounds.Size)
         Dim player As Control = f.VideoSourcePlayer
         Assert.Equal(640 / 480, player.Width / player.Height, 1)
-        Assert.InRange(player.Width, f.ClientSize.Width * 0.9, f.ClientSize.Width + 2)
+        Assert.True(f.ClientRectangle.Contains(Rectangle.Inflate(player.Bounds, -1, -1)))
 
         PressKey(f, Keys.F)
         WaitFor(Function() f.WindowState = FormWindowState.Normal)
