@@ -68,6 +68,16 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub AMissingSavedCameraOrSizeFallsBackToTheFirst()
+        SetValue(Registry.LocalMachine, "Driver", 5)
+        SetValue(Registry.CurrentUser, "5_VideoWidth", 123)
+        SetValue(Registry.CurrentUser, "5_VideoHeight", 45)
+        Dim f As Form1 = Open()
+        Assert.Equal("Desk", f.DevicesCombo.Text)
+        Assert.Equal(New Size(640, 480), f.videoDevice.DesiredFrameSize)
+    End Sub
+
+    <Fact>
     Public Sub TextsComeFromTheLanguageFileWithEnglishAsFallback()
         IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Video Plugin_Test.lan"), "; 5028 comment" & vbLf & "#5001 comment" & vbLf & "5001 Test title" & vbLf & "5025 Test freeze" & vbLf)
         SetValue(Registry.LocalMachine, "Language", "Test", "Software\" & Company & "\Host\Preferrences")
@@ -122,6 +132,17 @@ Public Class JobTests
             Assert.Equal(Imaging.ImageFormat.Bmp, saved.RawFormat)
         End Using
         Assert.False(f.PictureBox1.Visible)
+
+        ' A capture while frozen saves the frozen picture and releases it.
+        f.FreezeToolStripMenuItem.PerformClick()
+        WaitFor(Function() f.PictureBox1.Visible)
+        Dim frozen As Color = CType(f.PictureBox1.Image, Bitmap).GetPixel(0, 0)
+        Threading.Thread.Sleep(200)
+        f.CaptureToolStripMenuItem.PerformClick()
+        WaitFor(Function() Not f.PictureBox1.Visible)
+        Using saved As New Bitmap(imageFile)
+            Assert.Equal(frozen.ToArgb(), saved.GetPixel(0, 0).ToArgb())
+        End Using
     End Sub
 
     <Fact>
