@@ -54,27 +54,18 @@ Public Class JobTests
         Application.DoEvents()
     End Sub
 
-    <Fact>
-    Public Sub StartShowsTheSavedCameraAtItsSavedSize()
-        SetValue(Registry.LocalMachine, "Driver", 1)
-        SetValue(Registry.CurrentUser, "1_VideoWidth", 400)
-        SetValue(Registry.CurrentUser, "1_VideoHeight", 300)
+    ' A saved camera or size that is not there falls back to the first.
+    <Theory, InlineData(1, 400, 300, "Second", 400, 300), InlineData(5, 123, 45, "Desk", 640, 480)>
+    Public Sub StartShowsTheSavedCameraAtItsSavedSize(ByVal driver As Integer, ByVal width As Integer, ByVal height As Integer, ByVal camera As String, ByVal shownWidth As Integer, ByVal shownHeight As Integer)
+        SetValue(Registry.LocalMachine, "Driver", driver)
+        SetValue(Registry.CurrentUser, driver & "_VideoWidth", width)
+        SetValue(Registry.CurrentUser, driver & "_VideoHeight", height)
         Dim f As Form1 = Open()
         Dim frameSize As Size
         AddHandler f.videoDevice.NewFrame, Sub(s, e) frameSize = e.Frame.Size
-        WaitFor(Function() frameSize = New Size(400, 300))
-        Assert.Equal("Second", f.DevicesCombo.Text)
-        Assert.Equal(New Size(400, 300), f.ClientSize)
-    End Sub
-
-    <Fact>
-    Public Sub AMissingSavedCameraOrSizeFallsBackToTheFirst()
-        SetValue(Registry.LocalMachine, "Driver", 5)
-        SetValue(Registry.CurrentUser, "5_VideoWidth", 123)
-        SetValue(Registry.CurrentUser, "5_VideoHeight", 45)
-        Dim f As Form1 = Open()
-        Assert.Equal("Desk", f.DevicesCombo.Text)
-        Assert.Equal(New Size(640, 480), f.videoDevice.DesiredFrameSize)
+        WaitFor(Function() frameSize = New Size(shownWidth, shownHeight))
+        Assert.Equal(camera, f.DevicesCombo.Text)
+        Assert.Equal(frameSize, f.ClientSize)
     End Sub
 
     <Fact>
