@@ -54,6 +54,21 @@ Public Class JobTests
         Application.DoEvents()
     End Sub
 
+    ' Freezes by the menu and gives the frozen picture's first pixel, once the live frames have moved on.
+    Private Shared Function Freeze(ByVal f As Form1) As Color
+        f.FreezeToolStripMenuItem.PerformClick()
+        WaitFor(Function() f.PictureBox1.Visible)
+        Dim frozen As Color = CType(f.PictureBox1.Image, Bitmap).GetPixel(0, 0)
+        Threading.Thread.Sleep(200)
+        Return frozen
+    End Function
+
+    Private Sub AssertSavedPicture(ByVal frozen As Color)
+        Using saved As New Bitmap(imageFile)
+            Assert.Equal(frozen.ToArgb(), saved.GetPixel(0, 0).ToArgb())
+        End Using
+    End Sub
+
     ' A saved camera or size that is not there falls back to the first.
     <Theory, InlineData(1, 400, 300, "Second", 400, 300), InlineData(5, 123, 45, "Desk", 640, 480)>
     Public Sub StartShowsTheSavedCameraAtItsSavedSize(ByVal driver As Integer, ByVal width As Integer, ByVal height As Integer, ByVal camera As String, ByVal shownWidth As Integer, ByVal shownHeight As Integer)
@@ -94,23 +109,16 @@ Public Class JobTests
     Public Sub FreezeThenReleaseSavesTheFrozenPictureOnlyWithSwitchMethod0(ByVal switchMethod As Integer)
         SetValue(Registry.LocalMachine, "SwitchMethod", switchMethod)
         Dim f As Form1 = Open()
-        f.FreezeToolStripMenuItem.PerformClick()
-        WaitFor(Function() f.PictureBox1.Visible)
+        Dim frozen As Color = Freeze(f)
         Assert.False(f.FreezeToolStripMenuItem.Enabled)
         Assert.True(f.ReleaseToolStripMenuItem.Enabled)
-        Dim frozen As Color = CType(f.PictureBox1.Image, Bitmap).GetPixel(0, 0)
-        Threading.Thread.Sleep(200)
 
         PressKey(f, Keys.Space)
         WaitFor(Function() Not f.PictureBox1.Visible)
         Assert.True(f.FreezeToolStripMenuItem.Enabled)
         Assert.False(f.ReleaseToolStripMenuItem.Enabled)
         Assert.Equal(switchMethod = 0, IO.File.Exists(imageFile))
-        If switchMethod = 0 Then
-            Using saved As New Bitmap(imageFile)
-                Assert.Equal(frozen.ToArgb(), saved.GetPixel(0, 0).ToArgb())
-            End Using
-        End If
+        If switchMethod = 0 Then AssertSavedPicture(frozen)
     End Sub
 
     <Fact>
@@ -125,15 +133,10 @@ Public Class JobTests
         Assert.False(f.PictureBox1.Visible)
 
         ' A capture while frozen saves the frozen picture and releases it.
-        f.FreezeToolStripMenuItem.PerformClick()
-        WaitFor(Function() f.PictureBox1.Visible)
-        Dim frozen As Color = CType(f.PictureBox1.Image, Bitmap).GetPixel(0, 0)
-        Threading.Thread.Sleep(200)
+        Dim frozen As Color = Freeze(f)
         f.CaptureToolStripMenuItem.PerformClick()
         WaitFor(Function() Not f.PictureBox1.Visible)
-        Using saved As New Bitmap(imageFile)
-            Assert.Equal(frozen.ToArgb(), saved.GetPixel(0, 0).ToArgb())
-        End Using
+        AssertSavedPicture(frozen)
     End Sub
 
     <Fact>
