@@ -259,6 +259,12 @@ ErrorHandler:
         End If
     End Sub
     Private Sub videoDevice_SnapshotFrame(ByVal sender As Object, ByVal eventArgs As NewFrameEventArgs) Handles videoDevice.SnapshotFrame
+        ' The capture thread raises this event. The handler runs again on the UI thread with a copy
+        ' of the frame, and the capture thread does not wait for it, so Disconnect can wait for it.
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New NewFrameEventHandler(AddressOf videoDevice_SnapshotFrame), sender, New NewFrameEventArgs(CType(eventArgs.Frame.Clone(), Bitmap)))
+            Exit Sub
+        End If
         ' SnapshotFrame drives the freeze state. When nothing is shown, it stores the frame and
         ' freezes. Otherwise it releases, first saving the image if this is a capture or if
         ' SwitchMethod is 0.
@@ -267,6 +273,7 @@ ErrorHandler:
                 ' If a capture arrives while frozen, the frozen image is saved instead of the new
                 ' frame.
                 If bfrozen = False Then
+                    If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
                     PictureBox1.Image = CType(eventArgs.Frame.Clone(), Image)
                 End If
                 'Make sure that an image was provided
@@ -282,11 +289,11 @@ ErrorHandler:
             ' box, so live video shows again.
             bfrozen = False
         Else
+            If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
             PictureBox1.Image = CType(eventArgs.Frame.Clone(), Image)
             bfrozen = True
         End If
-        ' Routed through SetText, which marshals to the UI thread. This handler can run where
-        ' InvokeRequired is true.
+        ' SetText shows or hides the frozen picture and sets the menu to match.
         SetText(Language.LoadString(5001))
         ' The frame is cloned before it is kept, so disposing the event's frame leaves the
         ' PictureBox image intact.

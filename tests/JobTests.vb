@@ -189,6 +189,9 @@ Public Class JobTests
     Public Sub EscapeEndsTheSessionAndStopsTheVideo()
         Dim f As Form1 = Open()
         Dim device As AForge.Video.DirectShow.VideoCaptureDevice = f.videoDevice
+        ' Esc comes before the UI has handled a capture's snapshot.
+        f.CaptureToolStripMenuItem.PerformClick()
+        Threading.Thread.Sleep(200)
         PressKey(f, Keys.Escape)
         Assert.True(f.IsDisposed)
         Assert.False(device.IsRunning)
