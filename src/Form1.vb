@@ -138,7 +138,7 @@ ErrorHandler:
         If e.KeyCode = Keys.Escape Then ExitToolStripMenuItem_Click(Me, Nothing)
         If e.KeyCode = Keys.F Then FullscreenToggle()
         ' Space toggles between freeze and release through the snapshot handler.
-        If e.KeyCode = Keys.Space Then videoDevice.SimulateTrigger()
+        If e.KeyCode = Keys.Space AndAlso videoDevice IsNot Nothing Then videoDevice.SimulateTrigger()
         If e.KeyCode = Keys.Enter Then CaptureToolStripMenuItem_Click(Me, Nothing)
     End Sub
 
@@ -361,12 +361,14 @@ ErrorHandler:
     End Sub
 
     Private Sub FreezeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FreezeToolStripMenuItem.Click
+        If videoDevice Is Nothing Then Return
         If bfrozen = False Then
             videoDevice.SimulateTrigger()
         End If
     End Sub
 
     Private Sub ReleaseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReleaseToolStripMenuItem.Click
+        If videoDevice Is Nothing Then Return
         If bfrozen Then
             videoDevice.SimulateTrigger()
         End If
@@ -375,6 +377,7 @@ ErrorHandler:
     Private Sub CaptureToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CaptureToolStripMenuItem.Click
         ' bCap must be set before the trigger so the snapshot handler sees it. Both branches
         ' trigger the same way.
+        If videoDevice Is Nothing Then Return
         bCap = True
         If bfrozen Then
             videoDevice.SimulateTrigger()

@@ -203,6 +203,9 @@ Public Class JobTests
         Dim f As Form1 = Open()
         Assert.Equal("No DirectShow devices found", f.DevicesCombo.Text)
         Assert.Null(f.videoDevice)
+        PressKey(f, Keys.Space)
+        PressKey(f, Keys.Enter)
+        f.FreezeToolStripMenuItem.PerformClick()
         Assert.False(f.Label1.Visible)
         f.Close()
 
