@@ -194,8 +194,10 @@ ErrorHandler:
             ResCombo.Items.Clear()
             snapCombo.Items.Clear()
 
-            videoCapabilities = videoDevice.VideoCapabilities
-            snapshotCapabilities = videoDevice.SnapshotCapabilities
+            ' A camera can list a size more than once. Each size is kept once, as in the combos, so
+            ' a combo index is also the index of its capability.
+            videoCapabilities = videoDevice.VideoCapabilities?.GroupBy(Function(c) c.FrameSize).Select(Function(g) g.First()).ToArray()
+            snapshotCapabilities = videoDevice.SnapshotCapabilities?.GroupBy(Function(c) c.FrameSize).Select(Function(g) g.First()).ToArray()
 
             Dim capability As VideoCapabilities
             Dim formatted As String

@@ -7,7 +7,8 @@ Public Class JobTests
 
     Const Company As String = "VideoUVC Tests"
     Const SettingsKey As String = "Software\" & Company & "\Plugins\Video Plugin\Settings"
-    Const Cameras As String = "Desk:640x480,320x240:1280x960;Second:800x600,400x300:800x600;Broken::"
+    ' Second lists 800x600 twice, as a camera does for each of its formats.
+    Const Cameras As String = "Desk:640x480,320x240:1280x960;Second:800x600,800x600,400x300:800x600;Broken::"
     Private ReadOnly pluginsIni As String = IO.Path.Combine(IO.Path.GetDirectoryName(Application.StartupPath), "plugins.ini")
     Private ReadOnly imageFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "VideoUVC.Tests.bmp")
     Private form As Form1
