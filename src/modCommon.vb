@@ -159,8 +159,8 @@ Module modCommon
         Try
 
             ' Registry key names are case-insensitive, so "Video plugin" reaches the same key
-            ' ReadSetup reads. Writing under HKLM can fail without rights, and the exception then
-            ' also skips the per-user sizes.
+            ' ReadSetup reads. Writing under HKLM can fail without rights; the per-user sizes are
+            ' saved all the same.
             myKey = Registry.LocalMachine.OpenSubKey("Software\" & AppInfo.CompanyNameReg & "\Plugins\Video plugin\Settings", True)
             If myKey Is Nothing Then
                 myKey = Registry.LocalMachine.CreateSubKey("Software\" & AppInfo.CompanyNameReg & "\Plugins\Video plugin\Settings")
@@ -168,6 +168,11 @@ Module modCommon
 
             myKey.SetValue("Driver", AppInfo.Driver)
             myKey.Close()
+        Catch ex As Exception
+            MsgBox("ERROR in SaveSetup: " & ex.Message, MsgBoxStyle.Information)
+        End Try
+
+        Try
 
             myKey = Registry.CurrentUser.OpenSubKey("Software\" & AppInfo.CompanyNameReg & "\Plugins\Video plugin\Settings", True)
             If myKey Is Nothing Then

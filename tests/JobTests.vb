@@ -160,14 +160,25 @@ Public Class JobTests
         Assert.Equal(New Size(640, 480), f.ClientSize)
     End Sub
 
-    <Theory, InlineData(True), InlineData(False)>
-    Public Sub SetupStoresTheChosenCameraAndSizeOnlyOnOk(ByVal ok As Boolean)
+    ' Where the machine-wide key can't be written, as for a user without rights, the user's size
+    ' is stored all the same.
+    <Theory, InlineData(True, True), InlineData(False, True), InlineData(True, False)>
+    Public Sub SetupStoresTheChosenCameraAndSizeOnlyOnOk(ByVal ok As Boolean, ByVal machineKeyWritable As Boolean)
+        If Not machineKeyWritable Then
+            ' Mono keeps a key as a folder: with a file in its place the key can't be opened or made.
+            Dim key As String = "/etc/mono/registry/LocalMachine/" & SettingsKey.ToLower().Replace("\", "/")
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(key))
+            IO.File.WriteAllText(key, "")
+        End If
         Dim f As Form1 = Open()
         Dim answer As New Timer With {.Interval = 50}
         AddHandler answer.Tick,
             Sub()
-                For Each dialog As Setup In Application.OpenForms.OfType(Of Setup)().ToList()
-                    answer.Stop()
+                ' SaveSetup's message that the machine-wide key can't be written is answered too.
+                For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) TypeName(x) = "MessageBoxForm").ToList()
+                    box.Close()
+                Next
+                For Each dialog As Setup In Application.OpenForms.OfType(Of Setup)().Where(Function(x) x.Visible).ToList()
                     Assert.Equal("Desk", dialog.DevicesCombo.Text)
                     dialog.DevicesCombo.SelectedIndex = 1
                     Assert.Equal({"800 x 600", "400 x 300"}, dialog.videoResolutionsCombo.Items.Cast(Of String)())
@@ -177,9 +188,10 @@ Public Class JobTests
             End Sub
         answer.Start()
         f.SetupToolStripMenuItem.PerformClick()
+        answer.Stop()
         WaitFor(Function() f.videoDevice.IsRunning)
 
-        Assert.Equal(If(ok, 1, 0), Val(Registry.GetValue("HKEY_LOCAL_MACHINE\" & SettingsKey, "Driver", Nothing)))
+        Assert.Equal(If(ok And machineKeyWritable, 1, 0), Val(Registry.GetValue("HKEY_LOCAL_MACHINE\" & SettingsKey, "Driver", Nothing)))
         Assert.Equal(If(ok, 400, 0), Val(Registry.GetValue("HKEY_CURRENT_USER\" & SettingsKey, "1_VideoWidth", Nothing)))
         Assert.Equal(If(ok, 1, 0), f.DevicesCombo.SelectedIndex)
         Assert.Equal(If(ok, New Size(400, 300), New Size(640, 480)), f.videoDevice.DesiredFrameSize)
