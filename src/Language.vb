@@ -55,12 +55,12 @@ Module Language
                             ctlObject.Text = LoadString(Val(ctlObject.Tag))
                     End Select
 
-                    ' Only direct children are set, each from its own Tag. Deeper levels are not
-                    ' visited.
+                    ' Only direct children with a numeric Tag are set, each from its own Tag. Deeper
+                    ' levels are not visited.
                     If Not (ctlObject.controls Is Nothing) Then
                         If ctlObject.controls.count > 0 Then
                             For Each ctlCtrl In ctlObject.controls
-                                ctlCtrl.Text = LoadString(ctlCtrl.Tag)
+                                If Val(ctlCtrl.Tag) <> 0 Then ctlCtrl.Text = LoadString(ctlCtrl.Tag)
                             Next
                         End If
                     End If
@@ -170,6 +170,7 @@ myError:
                 End If
             Loop
 
+            sr1.Close()
             sr1 = Nothing
 
         End If
