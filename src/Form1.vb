@@ -402,7 +402,9 @@ ErrorHandler:
             End If
 
             'Say now to pop the form up so the user can see the settings and change/agree with them
-            If .ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            ' With no camera, or one that can't be read, no resolution is chosen and OK changes
+            ' nothing.
+            If .ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso .videoResolutionsCombo.SelectedIndex >= 0 Then
                 ' The combo index is used directly as an index into videoCapabilities, so each
                 ' combo entry must sit at the same position as its capability.
                 AppInfo.VideoWidth = videoCapabilities(.videoResolutionsCombo.SelectedIndex).FrameSize.Width

@@ -64,6 +64,23 @@ Public Class JobTests
         Return frozen
     End Function
 
+    ' Opens Setup by its menu and answers the dialog, and the messages that follow it.
+    Private Shared Sub UseSetup(ByVal f As Form1, ByVal answer As Action(Of Setup))
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) TypeName(x) = "MessageBoxForm").ToList()
+                    box.Close()
+                Next
+                For Each dialog As Setup In Application.OpenForms.OfType(Of Setup)().Where(Function(x) x.Visible).ToList()
+                    answer(dialog)
+                Next
+            End Sub
+        timer.Start()
+        f.SetupToolStripMenuItem.PerformClick()
+        timer.Stop()
+    End Sub
+
     Private Sub AssertSavedPicture(ByVal frozen As Color)
         Using saved As New Bitmap(imageFile)
             Assert.Equal(frozen.ToArgb(), saved.GetPixel(0, 0).ToArgb())
@@ -171,24 +188,14 @@ Public Class JobTests
             IO.File.WriteAllText(key, "")
         End If
         Dim f As Form1 = Open()
-        Dim answer As New Timer With {.Interval = 50}
-        AddHandler answer.Tick,
-            Sub()
-                ' SaveSetup's message that the machine-wide key can't be written is answered too.
-                For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) TypeName(x) = "MessageBoxForm").ToList()
-                    box.Close()
-                Next
-                For Each dialog As Setup In Application.OpenForms.OfType(Of Setup)().Where(Function(x) x.Visible).ToList()
-                    Assert.Equal("Desk", dialog.DevicesCombo.Text)
-                    dialog.DevicesCombo.SelectedIndex = 1
-                    Assert.Equal({"800 x 600", "400 x 300"}, dialog.videoResolutionsCombo.Items.Cast(Of String)())
-                    dialog.videoResolutionsCombo.SelectedIndex = 1
-                    If ok Then dialog.OK_Button.PerformClick() Else dialog.Cancel_Button.PerformClick()
-                Next
-            End Sub
-        answer.Start()
-        f.SetupToolStripMenuItem.PerformClick()
-        answer.Stop()
+        UseSetup(f,
+            Sub(dialog)
+                Assert.Equal("Desk", dialog.DevicesCombo.Text)
+                dialog.DevicesCombo.SelectedIndex = 1
+                Assert.Equal({"800 x 600", "400 x 300"}, dialog.videoResolutionsCombo.Items.Cast(Of String)())
+                dialog.videoResolutionsCombo.SelectedIndex = 1
+                If ok Then dialog.OK_Button.PerformClick() Else dialog.Cancel_Button.PerformClick()
+            End Sub)
         WaitFor(Function() f.videoDevice.IsRunning)
 
         Assert.Equal(If(ok And machineKeyWritable, 1, 0), Val(Registry.GetValue("HKEY_LOCAL_MACHINE\" & SettingsKey, "Driver", Nothing)))
@@ -219,6 +226,7 @@ Public Class JobTests
         PressKey(f, Keys.Space)
         PressKey(f, Keys.Enter)
         f.FreezeToolStripMenuItem.PerformClick()
+        UseSetup(f, Sub(dialog) dialog.OK_Button.PerformClick())
         Assert.False(f.Label1.Visible)
         f.Close()
 
