@@ -262,7 +262,8 @@ ErrorHandler:
     End Sub
     Private Sub videoDevice_SnapshotFrame(ByVal sender As Object, ByVal eventArgs As NewFrameEventArgs) Handles videoDevice.SnapshotFrame
         ' The capture thread raises this event. The handler runs again on the UI thread with a copy
-        ' of the frame, and the capture thread does not wait for it, so Disconnect can wait for it.
+        ' of the frame, and the capture thread does not wait for the UI, so Disconnect's wait for
+        ' the capture thread always ends.
         If Me.InvokeRequired Then
             Me.BeginInvoke(New NewFrameEventHandler(AddressOf videoDevice_SnapshotFrame), sender, New NewFrameEventArgs(CType(eventArgs.Frame.Clone(), Bitmap)))
             Exit Sub
