@@ -3,10 +3,10 @@ Imports AForge.Video.DirectShow
 
 Partial Friend Class Form1
     ''' <summary>
-    ''' Aliased to SendMessageA, which waits until the host window has processed the message. wParam
-    ''' 1 means the image file is ready and 2 means the session is closing.
+    ''' SendMessageA waits until the host window has processed the message. wParam 1 means the image
+    ''' file is ready and 2 means the session is closing.
     ''' </summary>
-    Private Declare Function SendNotifyMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public videoDevices As FilterInfoCollection
     Public WithEvents videoDevice As VideoCaptureDevice
     Public videoCapabilities() As VideoCapabilities
@@ -113,7 +113,7 @@ ErrorHandler:
     End Sub
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        SendNotifyMessage(CInt(AppInfo.PluginHWND), CInt(AppInfo.VIDEO32_MessageID), 2, 0)
+        SendMessage(CInt(AppInfo.PluginHWND), CInt(AppInfo.VIDEO32_MessageID), 2, 0)
         Disconnect()
     End Sub
 
@@ -285,7 +285,7 @@ ErrorHandler:
                     'Save it to the VIDEO32 image file
                     PictureBox1.Image.Save(AppInfo.VIDEO32_ImageFile, Imaging.ImageFormat.Bmp)
                     'Tell the server that the image file is ready
-                    SendNotifyMessage(CInt(AppInfo.PluginHWND), CInt(AppInfo.VIDEO32_MessageID), 1, 0)
+                    SendMessage(CInt(AppInfo.PluginHWND), CInt(AppInfo.VIDEO32_MessageID), 1, 0)
                 End If
             End If
             ' Any trigger while frozen or capturing ends frozen. SetText then hides the picture
