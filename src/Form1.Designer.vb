@@ -30,12 +30,12 @@ Partial Class Form1
         Me.Button1 = New System.Windows.Forms.Button()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.MenuStrip1 = New System.Windows.Forms.MainMenu(Me.components)
-        Me.ExitToolStripMenuItem = New System.Windows.Forms.MenuItem()
-        Me.FreezeToolStripMenuItem = New System.Windows.Forms.MenuItem()
-        Me.ReleaseToolStripMenuItem = New System.Windows.Forms.MenuItem()
-        Me.CaptureToolStripMenuItem = New System.Windows.Forms.MenuItem()
-        Me.SetupToolStripMenuItem = New System.Windows.Forms.MenuItem()
+        Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
+        Me.ExitMenuItem = New System.Windows.Forms.MenuItem()
+        Me.FreezeMenuItem = New System.Windows.Forms.MenuItem()
+        Me.ReleaseMenuItem = New System.Windows.Forms.MenuItem()
+        Me.CaptureMenuItem = New System.Windows.Forms.MenuItem()
+        Me.SetupMenuItem = New System.Windows.Forms.MenuItem()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -114,40 +114,40 @@ Partial Class Form1
         Me.Label1.Text = "Failed to open driver"
         Me.Label1.Visible = False
         '
-        'MenuStrip1
+        'MainMenu1
         '
-        Me.MenuStrip1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.ExitToolStripMenuItem, Me.FreezeToolStripMenuItem, Me.ReleaseToolStripMenuItem, Me.CaptureToolStripMenuItem, Me.SetupToolStripMenuItem})
+        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.ExitMenuItem, Me.FreezeMenuItem, Me.ReleaseMenuItem, Me.CaptureMenuItem, Me.SetupMenuItem})
         '
-        'ExitToolStripMenuItem
+        'ExitMenuItem
         '
-        Me.ExitToolStripMenuItem.Index = 0
-        Me.ExitToolStripMenuItem.Tag = "5024"
-        Me.ExitToolStripMenuItem.Text = "End Session"
+        Me.ExitMenuItem.Index = 0
+        Me.ExitMenuItem.Tag = "5024"
+        Me.ExitMenuItem.Text = "End Session"
         '
-        'FreezeToolStripMenuItem
+        'FreezeMenuItem
         '
-        Me.FreezeToolStripMenuItem.Index = 1
-        Me.FreezeToolStripMenuItem.Tag = "5025"
-        Me.FreezeToolStripMenuItem.Text = "Freeze"
+        Me.FreezeMenuItem.Index = 1
+        Me.FreezeMenuItem.Tag = "5025"
+        Me.FreezeMenuItem.Text = "Freeze"
         '
-        'ReleaseToolStripMenuItem
+        'ReleaseMenuItem
         '
-        Me.ReleaseToolStripMenuItem.Enabled = False
-        Me.ReleaseToolStripMenuItem.Index = 2
-        Me.ReleaseToolStripMenuItem.Tag = "5026"
-        Me.ReleaseToolStripMenuItem.Text = "Release"
+        Me.ReleaseMenuItem.Enabled = False
+        Me.ReleaseMenuItem.Index = 2
+        Me.ReleaseMenuItem.Tag = "5026"
+        Me.ReleaseMenuItem.Text = "Release"
         '
-        'CaptureToolStripMenuItem
+        'CaptureMenuItem
         '
-        Me.CaptureToolStripMenuItem.Index = 3
-        Me.CaptureToolStripMenuItem.Tag = "5027"
-        Me.CaptureToolStripMenuItem.Text = "Capture"
+        Me.CaptureMenuItem.Index = 3
+        Me.CaptureMenuItem.Tag = "5027"
+        Me.CaptureMenuItem.Text = "Capture"
         '
-        'SetupToolStripMenuItem
+        'SetupMenuItem
         '
-        Me.SetupToolStripMenuItem.Index = 4
-        Me.SetupToolStripMenuItem.Tag = "5028"
-        Me.SetupToolStripMenuItem.Text = "Setup"
+        Me.SetupMenuItem.Index = 4
+        Me.SetupMenuItem.Tag = "5028"
+        Me.SetupMenuItem.Text = "Setup"
         '
         'Form1
         '
@@ -165,7 +165,7 @@ Partial Class Form1
         Me.Controls.Add(Me.VideoSourcePlayer)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.KeyPreview = True
-        Me.Menu = Me.MenuStrip1
+        Me.Menu = Me.MainMenu1
         Me.Name = "Form1"
         Me.Tag = "5001"
         Me.Text = "Video frame grabber"
@@ -181,10 +181,10 @@ Partial Class Form1
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents MenuStrip1 As System.Windows.Forms.MainMenu
-    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents FreezeToolStripMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents ReleaseToolStripMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents CaptureToolStripMenuItem As System.Windows.Forms.MenuItem
-    Friend WithEvents SetupToolStripMenuItem As System.Windows.Forms.MenuItem
+    Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
+    Friend WithEvents ExitMenuItem As System.Windows.Forms.MenuItem
+    Friend WithEvents FreezeMenuItem As System.Windows.Forms.MenuItem
+    Friend WithEvents ReleaseMenuItem As System.Windows.Forms.MenuItem
+    Friend WithEvents CaptureMenuItem As System.Windows.Forms.MenuItem
+    Friend WithEvents SetupMenuItem As System.Windows.Forms.MenuItem
 End Class

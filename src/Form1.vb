@@ -12,7 +12,7 @@ Partial Friend Class Form1
     Public videoCapabilities() As VideoCapabilities
     Public snapshotCapabilities() As VideoCapabilities
     Public bfrozen As Boolean
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
+    Private Sub ExitMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitMenuItem.Click
         Me.Close()
     End Sub
     Public bCap As Boolean
@@ -135,11 +135,11 @@ ErrorHandler:
     End Sub
 
     Private Sub Form1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        If e.KeyCode = Keys.Escape Then ExitToolStripMenuItem_Click(Me, Nothing)
+        If e.KeyCode = Keys.Escape Then ExitMenuItem_Click(Me, Nothing)
         If e.KeyCode = Keys.F Then FullscreenToggle()
         ' Space toggles between freeze and release through the snapshot handler.
         If e.KeyCode = Keys.Space AndAlso videoDevice IsNot Nothing Then videoDevice.SimulateTrigger()
-        If e.KeyCode = Keys.Enter Then CaptureToolStripMenuItem_Click(Me, Nothing)
+        If e.KeyCode = Keys.Enter Then CaptureMenuItem_Click(Me, Nothing)
     End Sub
 
     Private Sub FullscreenToggle()
@@ -157,7 +157,7 @@ ErrorHandler:
             Me.MaximumSize = Screen.FromControl(Me).Bounds.Size
         Else
             Me.TopMost = False
-            Me.Menu = Me.MenuStrip1
+            Me.Menu = Me.MainMenu1
             Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
 
         End If
@@ -249,13 +249,13 @@ ErrorHandler:
             If bCap Then
             End If
             If bfrozen Then
-                FreezeToolStripMenuItem.Enabled = False
-                ReleaseToolStripMenuItem.Enabled = True
+                FreezeMenuItem.Enabled = False
+                ReleaseMenuItem.Enabled = True
                 PictureBox1.Visible = True
             Else
                 PictureBox1.Visible = False
-                FreezeToolStripMenuItem.Enabled = True
-                ReleaseToolStripMenuItem.Enabled = False
+                FreezeMenuItem.Enabled = True
+                ReleaseMenuItem.Enabled = False
             End If
 
         End If
@@ -363,21 +363,21 @@ ErrorHandler:
         MsgBox("Error in Form1_Resize: " & Err.Number & vbNewLine & Err.Description, MsgBoxStyle.Information)
     End Sub
 
-    Private Sub FreezeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FreezeToolStripMenuItem.Click
+    Private Sub FreezeMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FreezeMenuItem.Click
         If videoDevice Is Nothing Then Return
         If bfrozen = False Then
             videoDevice.SimulateTrigger()
         End If
     End Sub
 
-    Private Sub ReleaseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReleaseToolStripMenuItem.Click
+    Private Sub ReleaseMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReleaseMenuItem.Click
         If videoDevice Is Nothing Then Return
         If bfrozen Then
             videoDevice.SimulateTrigger()
         End If
     End Sub
 
-    Private Sub CaptureToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CaptureToolStripMenuItem.Click
+    Private Sub CaptureMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CaptureMenuItem.Click
         ' bCap must be set before the trigger so the snapshot handler sees it. Both branches
         ' trigger the same way.
         If videoDevice Is Nothing Then Return
@@ -390,7 +390,7 @@ ErrorHandler:
         End If
     End Sub
 
-    Private Sub SetupToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetupToolStripMenuItem.Click
+    Private Sub SetupMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetupMenuItem.Click
         Dim setupform As New Setup
         With setupform
 

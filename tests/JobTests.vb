@@ -57,7 +57,7 @@ Public Class JobTests
 
     ' Freezes by the menu and gives the frozen picture's first pixel, once the live frames have moved on.
     Private Shared Function Freeze(ByVal f As Form1) As Color
-        f.FreezeToolStripMenuItem.PerformClick()
+        f.FreezeMenuItem.PerformClick()
         WaitFor(Function() f.PictureBox1.Visible)
         Dim frozen As Color = CType(f.PictureBox1.Image, Bitmap).GetPixel(0, 0)
         Threading.Thread.Sleep(200)
@@ -77,7 +77,7 @@ Public Class JobTests
                 Next
             End Sub
         timer.Start()
-        f.SetupToolStripMenuItem.PerformClick()
+        f.SetupMenuItem.PerformClick()
         timer.Stop()
     End Sub
 
@@ -107,14 +107,14 @@ Public Class JobTests
         SetValue(Registry.LocalMachine, "Language", "Test", "Software\" & Company & "\Host\Preferrences")
         Dim f As Form1 = Open()
         Assert.Equal("Test title", f.Text)
-        Assert.Equal("Test freeze", f.FreezeToolStripMenuItem.Text)
-        Assert.Equal("", f.SetupToolStripMenuItem.Text)
+        Assert.Equal("Test freeze", f.FreezeMenuItem.Text)
+        Assert.Equal("", f.SetupMenuItem.Text)
         f.Close()
 
         SetValue(Registry.LocalMachine, "Language", "Missing", "Software\" & Company & "\Host\Preferrences")
         f = Open()
         Assert.Equal("Video frame grabber", f.Text)
-        Assert.Equal("Setup", f.SetupToolStripMenuItem.Text)
+        Assert.Equal("Setup", f.SetupMenuItem.Text)
 
         ' Without plugins.ini the default company and host stand.
         IO.File.Delete(pluginsIni)
@@ -128,13 +128,13 @@ Public Class JobTests
         SetValue(Registry.LocalMachine, "SwitchMethod", switchMethod)
         Dim f As Form1 = Open()
         Dim frozen As Color = Freeze(f)
-        Assert.False(f.FreezeToolStripMenuItem.Enabled)
-        Assert.True(f.ReleaseToolStripMenuItem.Enabled)
+        Assert.False(f.FreezeMenuItem.Enabled)
+        Assert.True(f.ReleaseMenuItem.Enabled)
 
         PressKey(f, Keys.Space)
         WaitFor(Function() Not f.PictureBox1.Visible)
-        Assert.True(f.FreezeToolStripMenuItem.Enabled)
-        Assert.False(f.ReleaseToolStripMenuItem.Enabled)
+        Assert.True(f.FreezeMenuItem.Enabled)
+        Assert.False(f.ReleaseMenuItem.Enabled)
         Assert.Equal(switchMethod = 0, IO.File.Exists(imageFile))
         If switchMethod = 0 Then AssertSavedPicture(frozen)
     End Sub
@@ -152,7 +152,7 @@ Public Class JobTests
 
         ' A capture while frozen saves the frozen picture and releases it.
         Dim frozen As Color = Freeze(f)
-        f.CaptureToolStripMenuItem.PerformClick()
+        f.CaptureMenuItem.PerformClick()
         WaitFor(Function() Not f.PictureBox1.Visible)
         AssertSavedPicture(frozen)
     End Sub
@@ -173,7 +173,7 @@ Public Class JobTests
         PressKey(f, Keys.F)
         WaitFor(Function() f.WindowState = FormWindowState.Normal)
         Assert.Equal(FormBorderStyle.FixedDialog, f.FormBorderStyle)
-        Assert.Same(f.MenuStrip1, f.Menu)
+        Assert.Same(f.MainMenu1, f.Menu)
         Assert.Equal(New Size(640, 480), f.ClientSize)
     End Sub
 
@@ -210,7 +210,7 @@ Public Class JobTests
         Dim f As Form1 = Open()
         Dim device As AForge.Video.DirectShow.VideoCaptureDevice = f.videoDevice
         ' Esc comes before the UI has handled a capture's snapshot.
-        f.CaptureToolStripMenuItem.PerformClick()
+        f.CaptureMenuItem.PerformClick()
         Threading.Thread.Sleep(200)
         PressKey(f, Keys.Escape)
         Assert.True(f.IsDisposed)
@@ -225,7 +225,7 @@ Public Class JobTests
         Assert.Null(f.videoDevice)
         PressKey(f, Keys.Space)
         PressKey(f, Keys.Enter)
-        f.FreezeToolStripMenuItem.PerformClick()
+        f.FreezeMenuItem.PerformClick()
         UseSetup(f, Sub(dialog) dialog.OK_Button.PerformClick())
         Assert.False(f.Label1.Visible)
         f.Close()
