@@ -29,7 +29,7 @@ Partial Friend Class Form1
         videoDevices = New FilterInfoCollection(FilterCategory.VideoInputDevice)
         continue_line = 2
         ' add all devices to combo
-        enumeratedevices(DevicesCombo)
+        EnumerateDevices(DevicesCombo)
         continue_line = 3
         ReadSetup()
         continue_line = 4
@@ -168,7 +168,7 @@ ErrorHandler:
         ' Any resolution change restarts the stream with the new frame size.
         Button1_Click(Me, Nothing)
     End Sub
-    Sub enumeratedevices(ByVal Devcombo As ComboBox)
+    Sub EnumerateDevices(ByVal Devcombo As ComboBox)
 
         On Error GoTo ErrorHandler
         If videoDevices.Count <> 0 Then
@@ -395,7 +395,7 @@ ErrorHandler:
         With setupform
 
             'control form here
-            enumeratedevices(.DevicesCombo)
+            EnumerateDevices(.DevicesCombo)
             If .DevicesCombo.Items.Count > AppInfo.Driver Then
                 .DevicesCombo.SelectedIndex = AppInfo.Driver
             Else
