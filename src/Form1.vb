@@ -318,15 +318,15 @@ ErrorHandler:
         If AppInfo.FullScreen Then
             ' s is the frame aspect ratio, for example 640 / 480 = 1.333. On a 1920x1080 client
             ' that fits by height, Width = 1080 * 1.333 = 1440 and Left = (1920 - 1440) / 2 = 240.
-            s = CType(videoDevice.DesiredFrameSize.Width / videoDevice.DesiredFrameSize.Height, Single)
+            s = videoDevice.DesiredFrameSize.Width / videoDevice.DesiredFrameSize.Height
             Me.WindowState = FormWindowState.Maximized
             If Me.ClientSize.Height * s <= Me.ClientSize.Width Then
                 VideoSourcePlayer.Height = Me.ClientSize.Height + 2
-                VideoSourcePlayer.Width = CType(Me.ClientSize.Height * s, Integer)
+                VideoSourcePlayer.Width = Me.ClientSize.Height * s
                 VideoSourcePlayer.Top = -1
                 VideoSourcePlayer.Left = Me.ClientSize.Width / 2 - VideoSourcePlayer.Width / 2
             Else
-                VideoSourcePlayer.Height = CType(Me.ClientSize.Width / s, Integer)
+                VideoSourcePlayer.Height = Me.ClientSize.Width / s
                 VideoSourcePlayer.Width = Me.ClientSize.Width + 2
                 VideoSourcePlayer.Top = Me.ClientSize.Height / 2 - VideoSourcePlayer.Height / 2
 
